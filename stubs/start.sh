@@ -7,7 +7,7 @@ set -e
 root=$(cd "$(dirname "$0")/.." && pwd)
 dotnet build -v q -nologo "$root/stubs/Stubs.vbproj" >/dev/null
 dotnet build -v q -nologo "$root/src/LanlaVia.vbproj" >/dev/null
-gcc -shared -fPIC -O2 -o "$root/stubs/bin/ptyshim.so" "$root/stubs/ptyshim.c" -ldl
+mkdir -p "$root/stubs/bin"; gcc -shared -fPIC -O2 -o "$root/stubs/bin/ptyshim.so" "$root/stubs/ptyshim.c" -ldl
 cd "$root/src/bin/Debug/net48"
 install -m 755 "$root/stubs/reflash.bat" reflash.bat
 export LD_PRELOAD="$root/stubs/bin/ptyshim.so"
