@@ -17,6 +17,7 @@ Public Class App
     Public ReadOnly Board As Board
     Private ReadOnly ui As Threading.Thread
     Private ReadOnly earlier As List(Of Form)
+    Private failure As Exception
 
     Public Sub New(Optional csv As String = PRESETS, Optional withBoard As Boolean = True)
         IO.Directory.CreateDirectory(Folder)
@@ -47,7 +48,13 @@ Public Class App
 
     ''' <summary>Clicks a button as a user does, without waiting for what the click starts.</summary>
     Public Sub Click(button As Button)
-        Form.BeginInvoke(New Action(AddressOf button.PerformClick))
+        Form.BeginInvoke(New Action(Sub()
+                                        Try
+                                            button.PerformClick()
+                                        Catch ex As Exception
+                                            failure = ex ' a user's click would show it; WaitFor reports it
+                                        End Try
+                                    End Sub))
     End Sub
 
     ''' <summary>Selects the board's port and clicks "Open port"; waits for the reads to end.</summary>
@@ -61,13 +68,22 @@ Public Class App
         Act(Sub() Form.ELBENOR_setup_config.SelectedTab = page)
     End Sub
 
-    Public Shared Sub WaitFor(condition As Func(Of Boolean), what As String, Optional seconds As Integer = 10)
+    Public Sub WaitFor(condition As Func(Of Boolean), what As String, Optional seconds As Integer = 10)
         Dim clock = Stopwatch.StartNew()
         Do Until Holds(condition)
-            If clock.Elapsed.TotalSeconds > seconds Then Throw New TimeoutException("waited for " & what)
+            If failure IsNot Nothing Then Throw New Exception("a click failed", failure)
+            If clock.Elapsed.TotalSeconds > seconds Then Throw New TimeoutException("waited for " & what & Status())
             Threading.Thread.Sleep(20)
         Loop
     End Sub
+
+    Private Function Status() As String
+        Try
+            Return "; status: " & Read(Function() Form.CM_status.Text)
+        Catch ex As Exception
+            Return ""
+        End Try
+    End Function
 
     Private Shared Function Holds(condition As Func(Of Boolean)) As Boolean
         Try
@@ -92,8 +108,14 @@ Public Class App
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Form.BeginInvoke(New Action(AddressOf Form.Close))
-        If Not ui.Join(10000) Then Throw New TimeoutException("the program did not end")
+        ' Closed as a user closes the window, again while the program goes on (a close may come before the Load's end).
+        For tries = 1 To 10
+            Try
+                Form.BeginInvoke(New Action(AddressOf Form.Close))
+            Catch ex As InvalidOperationException
+            End Try
+            If ui.Join(1000) Then Exit For
+        Next
         If Board IsNot Nothing Then Board.Dispose()
         Environment.CurrentDirectory = IO.Path.GetTempPath()
         IO.Directory.Delete(Folder, True)

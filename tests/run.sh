@@ -8,7 +8,7 @@ dotnet build -v q -nologo "$root/tests/LanlaVia.Tests.vbproj" >/dev/null
 mkdir -p "$root/stubs/bin"
 gcc -shared -fPIC -O2 -o "$root/stubs/bin/ptyshim.so" "$root/stubs/ptyshim.c" -ldl
 runner=$(ls "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe)
-run=(mono "$runner" "$root/tests/bin/Debug/net48/LanlaVia.Tests.dll" -parallel none -noshadow)
+run=(mono "$runner" "$root/tests/bin/Debug/net48/LanlaVia.Tests.dll" -parallel none -noshadow -noappdomain)
 [ -n "${DISPLAY:-}" ] || run=(xvfb-run -a "${run[@]}")
 set +e
 LD_PRELOAD="$root/stubs/bin/ptyshim.so" "${run[@]}" 2>&1 | tee /tmp/lanlavia-tests.log
