@@ -10,6 +10,5 @@ dotnet build -v q -nologo "$root/src/LanlaVia.vbproj" >/dev/null
 mkdir -p "$root/stubs/bin"; gcc -shared -fPIC -O2 -o "$root/stubs/bin/ptyshim.so" "$root/stubs/ptyshim.c" -ldl
 cd "$root/src/bin/Debug/net48"
 install -m 755 "$root/stubs/reflash.bat" reflash.bat
-export LD_PRELOAD="$root/stubs/bin/ptyshim.so"
-run=(mono "$root/stubs/bin/Debug/net48/LanlaVia.Stubs.exe" "$PWD/LanlaVia.exe" "${ELBENOR_PORT:-/dev/ttyUSB0}")
+run=(env LD_PRELOAD="$root/stubs/bin/ptyshim.so" mono "$root/stubs/bin/Debug/net48/LanlaVia.Stubs.exe" "$PWD/LanlaVia.exe" "${ELBENOR_PORT:-/dev/ttyUSB0}")
 if [ -n "${DISPLAY:-}" ]; then exec "${run[@]}"; else exec xvfb-run -a "${run[@]}"; fi

@@ -7,11 +7,12 @@ root=$(cd "$(dirname "$0")/.." && pwd)
 dotnet build -v q -nologo "$root/tests/LanlaVia.Tests.vbproj" >/dev/null
 mkdir -p "$root/stubs/bin"
 gcc -shared -fPIC -O2 -o "$root/stubs/bin/ptyshim.so" "$root/stubs/ptyshim.c" -ldl
-runner=$(ls "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe)
-run=(mono "$runner" "$root/tests/bin/Debug/net48/LanlaVia.Tests.dll" -parallel none -noshadow -noappdomain)
+packages=$(dotnet nuget locals global-packages -l | sed "s/^global-packages: *//")
+runner=$(ls "$packages"/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe)
+run=(timeout -k 10 1200 env LD_PRELOAD="$root/stubs/bin/ptyshim.so" mono "$runner" "$root/tests/bin/Debug/net48/LanlaVia.Tests.dll" -parallel none -noshadow -noappdomain)
 [ -n "${DISPLAY:-}" ] || run=(xvfb-run -a "${run[@]}")
 set +e
-LD_PRELOAD="$root/stubs/bin/ptyshim.so" "${run[@]}" 2>&1 | tee /tmp/lanlavia-tests.log
+"${run[@]}" 2>&1 | tee /tmp/lanlavia-tests.log
 rc=${PIPESTATUS[0]}
 sed -n 's/.*Total: \([0-9]*\), Errors: \([0-9]*\), Failed: \([0-9]*\), Skipped: \([0-9]*\).*/\1 \2 \3 \4/p' /tmp/lanlavia-tests.log |
   tail -n 1 | { read -r total errors failed skipped && echo "$((total - errors - failed - skipped)) passed, $((errors + failed)) failed, $skipped skipped"; }
