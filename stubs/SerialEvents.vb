@@ -19,6 +19,7 @@ Public Class SerialEvents
                 Dim file = IO.Path.Combine(folder, New AssemblyName(e.Name).Name & ".dll")
                 Return If(IO.File.Exists(file), Assembly.LoadFrom(file), Nothing)
             End Function
+        Dim earlier = Application.OpenForms.Cast(Of Form).ToList()
         Dim ports As New List(Of SerialPort)
         Dim ui As New Threading.Thread(
             Sub()
@@ -34,20 +35,20 @@ Public Class SerialEvents
         ui.IsBackground = True
         ui.SetApartmentState(Threading.ApartmentState.STA)
         ui.Start()
-        Dim events As New Threading.Thread(Sub() Pump(ui, ports))
+        Dim events As New Threading.Thread(Sub() Pump(ui, ports, earlier))
         events.IsBackground = True
         events.Start()
         Return ui
     End Function
 
-    Private Shared Sub Pump(ui As Threading.Thread, ports As List(Of SerialPort))
+    Private Shared Sub Pump(ui As Threading.Thread, ports As List(Of SerialPort), earlier As List(Of Form))
         Dim chars As Object = Activator.CreateInstance(GetType(SerialDataReceivedEventArgs), BindingFlags.NonPublic Or BindingFlags.Instance,
                                                       Nothing, New Object() {SerialData.Chars}, Nothing)
         Do While ui.IsAlive
             Threading.Thread.Sleep(5)
             Try
-                If ports.Count = 0 AndAlso Application.OpenForms.Count > 0 Then
-                    Dim form = Application.OpenForms(0)
+                Dim form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) Not earlier.Contains(f))
+                If ports.Count = 0 AndAlso form IsNot Nothing Then
                     Dim found = form.GetType().GetFields(BindingFlags.NonPublic Or BindingFlags.Instance).Where(Function(f) f.FieldType Is GetType(SerialPort))
                     If found.Any() Then form.Invoke(New Action(AddressOf GuardTimers))
                     SyncLock ports

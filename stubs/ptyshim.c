@@ -60,9 +60,10 @@ int poll(struct pollfd *fds, nfds_t nfds, int timeout)
     seen = closes[fds[0].fd];
     do {
         rc = real_poll(fds, nfds, 50);
-        if (rc != 0)
-            return rc;
-    } while (closes[fds[0].fd] == seen);
+    } while (rc == 0 && closes[fds[0].fd] == seen);
+    if (closes[fds[0].fd] == seen)
+        return rc;
+    /* closed, and perhaps opened again on another port: nothing of that one is read here */
     fds[0].revents = 0;
     return 0;
 }

@@ -108,14 +108,9 @@ Public Class App
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        ' Closed as a user closes the window, again while the program goes on (a close may come before the Load's end).
-        For tries = 1 To 10
-            Try
-                Form.BeginInvoke(New Action(AddressOf Form.Close))
-            Catch ex As InvalidOperationException
-            End Try
-            If ui.Join(1000) Then Exit For
-        Next
+        WaitFor(Function() Form.com_Port_srch.Enabled, "the end of the form's Load")
+        Form.BeginInvoke(New Action(AddressOf Form.Close))
+        If Not ui.Join(10000) Then Throw New TimeoutException("the program did not end")
         If Board IsNot Nothing Then Board.Dispose()
         Environment.CurrentDirectory = IO.Path.GetTempPath()
         IO.Directory.Delete(Folder, True)
