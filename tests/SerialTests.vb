@@ -91,12 +91,19 @@ Public Class SerialTests
     End Sub
 
     <Fact>
-    Public Sub Live_output_follows_the_stick_and_close_port_ends_it()
+    Public Sub Live_output_follows_the_stick()
         Using app As New App()
             app.OpenPort()
             app.Board.MoveStick(4500, 3000)
             ' A new board: centres 4000, deadbands 2, scales 1; below centre as 16-bit two's complement.
             app.WaitFor(Function() app.Read(Function() app.Form.X_axis_scaled.Text = "499" AndAlso app.Form.Y_axis_scaled.Text = "-999"), "the scaled output")
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Close_port_disables_the_serial_controls_and_watches_the_ports_again()
+        Using app As New App()
+            app.OpenPort()
             app.Click(app.Form.close_Port)
             app.WaitFor(Function() app.Read(Function() app.Form.CM_status.Text) = "Port closed", "the close")
             app.Act(Sub()
