@@ -196,7 +196,7 @@ Public Class Board
         Do Until stopped
             Threading.Thread.Sleep(100)
             SyncLock gate
-                If debugOn AndAlso Powered Then
+                If debugOn AndAlso Powered AndAlso Not stopped Then
                     Send("Debug out:    " & String.Join("  ", {stickX, stickY, Scaled(stickX, 1), Scaled(stickY, 2)}.Select(Function(v) (v And &HFFFF).ToString("X4"))))
                 End If
             End SyncLock
@@ -205,7 +205,10 @@ Public Class Board
 
     ''' <summary>Removes the link and hangs up the line.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
-        stopped = True
+        ' Under the lock, so no frame is sent once the line may be closed and its number used again.
+        SyncLock gate
+            stopped = True
+        End SyncLock
         IO.File.Delete(PortName)
         close(slave)
     End Sub

@@ -2,7 +2,6 @@
 ' DataReceived. This starts a program as its own Sub Main does, on a UI thread of its own, and while
 ' it runs a worker thread raises DataReceived of every SerialPort its first form holds whenever bytes
 ' are waiting, so the form's handler runs as on Windows.
-Imports System.Collections
 Imports System.IO.Ports
 Imports System.Reflection
 
@@ -50,7 +49,7 @@ Public Class SerialEvents
                 Dim form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) Not earlier.Contains(f))
                 If ports.Count = 0 AndAlso form IsNot Nothing Then
                     Dim found = form.GetType().GetFields(BindingFlags.NonPublic Or BindingFlags.Instance).Where(Function(f) f.FieldType Is GetType(SerialPort))
-                    If found.Any() Then form.Invoke(New Action(AddressOf GuardTimers))
+                    If found.Any() Then form.Invoke(New Action(Of Form)(AddressOf MarshalTimers), form)
                     SyncLock ports
                         ports.AddRange(found.Select(Function(f) CType(f.GetValue(form), SerialPort)))
                     End SyncLock
@@ -65,65 +64,45 @@ Public Class SerialEvents
     End Sub
 
     ''' <summary>
-    ''' Mono keeps a UI thread's WinForms timers in a plain list, which a Timer stopped on another thread
-    ''' (as the form's reply handler stops RX_timeout) changes while the UI thread walks it; .NET hands
-    ''' such a stop to the timer's own thread. Run on the UI thread, this puts a guarded list in its place.
+    ''' A WinForms Timer that .NET lets another thread start or stop (the form's reply handler stops
+    ''' RX_timeout on this thread) is changed unguarded by Mono while its own thread runs it. Run on the
+    ''' form's thread, this puts in place of each of its timers one that hands such a change to that
+    ''' thread, as .NET does; the form's Handles are moved with it.
     ''' </summary>
-    Private Shared Sub GuardTimers()
-        Dim x11 = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUIX11")
-        Dim queues = CType(x11?.GetField("MessageQueues", BindingFlags.NonPublic Or BindingFlags.Static)?.GetValue(Nothing), Hashtable)
-        Dim queue = queues?(Threading.Thread.CurrentThread)
-        If queue Is Nothing Then Return
-        Dim field = queue.GetType().GetField("timer_list", BindingFlags.NonPublic Or BindingFlags.Instance)
-        field.SetValue(queue, New TimerList(CType(field.GetValue(queue), ICollection)))
+    Private Shared Sub MarshalTimers(form As Form)
+        For Each field In form.GetType().GetFields(BindingFlags.NonPublic Or BindingFlags.Instance).Where(Function(f) f.FieldType Is GetType(Timer))
+            Dim old = CType(field.GetValue(form), Timer)
+            Dim timer As New UiTimer(form) With {.Interval = old.Interval}
+            GC.SuppressFinalize(timer) ' no stop from the finalizer's thread once the form is gone
+            form.GetType().GetProperty(field.Name.TrimStart("_"c), BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(form, timer)
+            timer.Enabled = old.Enabled
+            old.Enabled = False
+        Next
     End Sub
 
-    Private Class TimerList
-        Inherits ArrayList
-        Private Shared ReadOnly Stopped As New Timer()
+    Private Class UiTimer
+        Inherits Timer
+        Private ReadOnly owner As Control
 
-        Public Sub New(timers As ICollection)
-            MyBase.New(timers)
+        Public Sub New(owner As Control)
+            Me.owner = owner
         End Sub
 
-        Public Overrides Function Add(value As Object) As Integer
-            SyncLock Me
-                Return MyBase.Add(value)
-            End SyncLock
-        End Function
-
-        Public Overrides Sub Remove(obj As Object)
-            SyncLock Me
-                MyBase.Remove(obj)
-            End SyncLock
-        End Sub
-
-        Public Overrides ReadOnly Property Count As Integer
+        Public Overrides Property Enabled As Boolean
             Get
-                SyncLock Me
-                    Return MyBase.Count
-                End SyncLock
+                Return MyBase.Enabled
             End Get
-        End Property
-
-        ''' <summary>A timer removed while the list is walked by index reads as a stopped one.</summary>
-        Default Public Overrides Property Item(index As Integer) As Object
-            Get
-                SyncLock Me
-                    Return If(index < MyBase.Count, MyBase.Item(index), Stopped)
-                End SyncLock
-            End Get
-            Set(value As Object)
-                SyncLock Me
-                    MyBase.Item(index) = value
-                End SyncLock
+            Set(value As Boolean)
+                If owner.InvokeRequired Then
+                    owner.BeginInvoke(New Action(Of Boolean)(AddressOf SetEnabled), value)
+                Else
+                    SetEnabled(value)
+                End If
             End Set
         End Property
 
-        Public Overrides Function GetEnumerator() As IEnumerator
-            SyncLock Me
-                Return ToArray().GetEnumerator()
-            End SyncLock
-        End Function
+        Private Sub SetEnabled(value As Boolean)
+            MyBase.Enabled = value
+        End Sub
     End Class
 End Class
