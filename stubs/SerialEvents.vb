@@ -46,8 +46,8 @@ Public Class SerialEvents
         Do While ui.IsAlive
             Threading.Thread.Sleep(5)
             Try
-                Dim form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) Not earlier.Contains(f))
-                If ports.Count = 0 AndAlso form IsNot Nothing Then
+                Dim form = If(ports.Count = 0, Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) Not earlier.Contains(f)), Nothing)
+                If form IsNot Nothing Then
                     Dim found = form.GetType().GetFields(BindingFlags.NonPublic Or BindingFlags.Instance).Where(Function(f) f.FieldType Is GetType(SerialPort))
                     If found.Any() Then form.Invoke(New Action(Of Form)(AddressOf MarshalTimers), form)
                     SyncLock ports
