@@ -64,6 +64,10 @@ Public Class App
         WaitFor(Function() Read(Function() Form.CM_status.Text = "Values refreshed" OrElse Form.CM_status.Text = "ELBENOR not connected"), "the port's reads")
     End Sub
 
+    Public Sub WaitForStatus(status As String)
+        WaitFor(Function() Read(Function() Form.CM_status.Text) = status, status)
+    End Sub
+
     Public Sub ShowTab(page As TabPage)
         Act(Sub() Form.ELBENOR_setup_config.SelectedTab = page)
     End Sub

@@ -70,7 +70,7 @@ Public Class CalibrationTests
         app.OpenPort()
         app.ShowTab(app.Form.Upgrade)
         app.Click(app.Form.Reflash_JS)
-        app.WaitFor(Function() app.Read(Function() app.Form.CM_status.Text) = status, status)
+        app.WaitForStatus(status)
     End Sub
 
     <Fact>

@@ -50,7 +50,7 @@ Public Class SerialTests
             app.ShowTab(app.Form.Operating)
             app.Act(Sub() app.Form.CM_status.Text = "")
             app.Click(app.Form.Op_rfresh_settings)
-            app.WaitFor(Function() app.Read(Function() app.Form.CM_status.Text) = "Values refreshed", "the refresh")
+            app.WaitForStatus("Values refreshed")
             AssertBoxesHold(app)
         End Using
     End Sub
@@ -63,10 +63,10 @@ Public Class SerialTests
             Dim sent = app.Read(Function() Boxes(app.Form).ToDictionary(Function(b) b.Key, Function(b) b.Value.Text))
             app.ShowTab(app.Form.Operating)
             app.Click(app.Form.Op_wr_settings)
-            app.WaitFor(Function() app.Read(Function() app.Form.CM_status.Text) = "New operating values written", "the writes")
+            app.WaitForStatus("New operating values written")
             Assert.Equal(sent, app.Board.Values.ToDictionary(Function(v) v.Key, Function(v) v.Value.ToString()))
             app.Click(app.Form.Op_rfresh_settings)
-            app.WaitFor(Function() app.Read(Function() app.Form.CM_status.Text) = "Values refreshed", "the refresh")
+            app.WaitForStatus("Values refreshed")
             Assert.Equal(sent, app.Read(Function() Boxes(app.Form).ToDictionary(Function(b) b.Key, Function(b) b.Value.Text)))
         End Using
     End Sub
@@ -105,7 +105,7 @@ Public Class SerialTests
         Using app As New App()
             app.OpenPort()
             app.Click(app.Form.close_Port)
-            app.WaitFor(Function() app.Read(Function() app.Form.CM_status.Text) = "Port closed", "the close")
+            app.WaitForStatus("Port closed")
             app.Act(Sub()
                         Assert.False(app.Form.close_Port.Enabled OrElse app.Form.Op_rfresh_settings.Enabled OrElse app.Form.Op_wr_settings.Enabled OrElse app.Form.Start_calibration.Enabled)
                         Assert.True(app.Form.open_Port.Enabled)
