@@ -234,11 +234,10 @@ Public Class ELBENOR_config
                 Control_search = Control_Setup(Control_inst).Split(",")
                 Company_Found = Control_search(0)
 
-                ' A company's row count is the number of times "name," occurs anywhere in the
-                ' file. The array therefore has one slot per row only if the company's rows are
-                ' consecutive and that name followed by a comma appears nowhere else. Example:
-                ' three rows starting "Name," give indices 0 to 2.
-                Control_Configs(Control_mnfs).Control_Cfg = New CAN_Setup_t(InStrCount(fileReader, Company_Found + ",") - 1) {}
+                ' A company's row count is the number of rows that start with "name,". The array
+                ' therefore has one slot per row only if the company's rows are consecutive.
+                ' Example: three rows starting "Name," give indices 0 to 2.
+                Control_Configs(Control_mnfs).Control_Cfg = New CAN_Setup_t(InStrCount(System.Environment.NewLine & fileReader, System.Environment.NewLine & Company_Found + ",") - 1) {}
                 Control_Configs(Control_mnfs).Company_Name = Company_Found
 
                 ' Row layout, columns 0 to 24: company, control number, the 20 X/Y values, gated
@@ -285,7 +284,7 @@ Public Class ELBENOR_config
                         Control_cntr = 0
                         Control_mnfs = Control_mnfs + 1
                         Company_Found = Control_search(0)
-                        Control_Configs(Control_mnfs).Control_Cfg = New CAN_Setup_t(InStrCount(fileReader, Company_Found + ",") - 1) {}
+                        Control_Configs(Control_mnfs).Control_Cfg = New CAN_Setup_t(InStrCount(System.Environment.NewLine & fileReader, System.Environment.NewLine & Company_Found + ",") - 1) {}
                         Control_Configs(Control_mnfs).Company_Name = Company_Found
                     End If
 
@@ -347,6 +346,9 @@ Public Class ELBENOR_config
                 System.Threading.Thread.Sleep(OUT_RES)
                 ELBENOR_ser_port.DiscardInBuffer()
                 ELBENOR_ser_port.DiscardOutBuffer()
+                ' The Handles clause already binds the handler and Reflash_JS_Click unbinds it;
+                ' removing it first keeps one binding however often the port is opened.
+                RemoveHandler ELBENOR_ser_port.DataReceived, AddressOf Me.ELBENOR_ser_port_DataReceived
                 AddHandler ELBENOR_ser_port.DataReceived, AddressOf Me.ELBENOR_ser_port_DataReceived
 
             Catch ex As Exception
@@ -453,6 +455,7 @@ Public Class ELBENOR_config
 
         CM_status.Text = "Waiting for reply " & ELBENOR_ser_port.BytesToRead
         CM_status.ForeColor = Color.Blue
+        RX_timeout.Enabled = True
         While ((RX_stat And 1) = 1)
             Application.DoEvents()
         End While
@@ -490,6 +493,7 @@ Public Class ELBENOR_config
 
             CM_status.Text = "Waiting for reply "
             CM_status.ForeColor = Color.Blue
+            RX_timeout.Enabled = True
 
             While ((RX_stat And 1) = 1)
                 Application.DoEvents()
@@ -570,7 +574,8 @@ Public Class ELBENOR_config
         Try
             ' ReadTo blocks until "->" arrives or the port's read timeout passes. It returns the
             ' text before the prompt, without the prompt. Any failure, including a read timeout,
-            ' closes the port. The controls are disabled and the port list rebuilt only if Close
+            ' closes the port and ends the handler, so the previous reply is not parsed again. The
+            ' controls are disabled and the port list rebuilt, on the UI thread, only if Close
             ' itself throws.
             ELBENOR_data = ELBENOR_ser_port.ReadTo("->")
         Catch ex As Exception
@@ -580,16 +585,19 @@ Public Class ELBENOR_config
 
             Catch ex1 As Exception
 
-                ELBENOR_ser_port.PortName = " "
-                Disable_COM_ctrls()
-                CM_status.Text = "Port no longer available"
-                CM_status.ForeColor = Color.Red
-                Serial_ports.Items.Clear()
-                For Each Srch_port In My.Computer.Ports.SerialPortNames
-                    Serial_ports.Items.Add(Srch_port)
-                Next
-                Exit Sub
+                Me.BeginInvoke(New MethodInvoker(
+                    Sub()
+                        ELBENOR_ser_port.PortName = " "
+                        Disable_COM_ctrls()
+                        CM_status.Text = "Port no longer available"
+                        CM_status.ForeColor = Color.Red
+                        Serial_ports.Items.Clear()
+                        For Each Srch_port In My.Computer.Ports.SerialPortNames
+                            Serial_ports.Items.Add(Srch_port)
+                        Next
+                    End Sub))
             End Try
+            Exit Sub
 
         End Try
 
@@ -801,9 +809,9 @@ Public Class ELBENOR_config
             RX_stat = RX_stat And Not WAIT_RX
 
         End If
-        ' Every frame stops the reply timeout, including debug frames that arrive while no command
-        ' is pending.
-        RX_timeout.Enabled = False
+        ' A frame that ends the wait stops the reply timeout, as does any frame while no command is
+        ' pending; a debug frame during a wait leaves it running.
+        If (RX_stat And WAIT_RX) = 0 Then RX_timeout.Enabled = False
     End Sub
 
     ''' <summary>
@@ -1410,7 +1418,7 @@ Tock_done:
 
                                             Set_OP_Param("XAD", X_auxd.Text)
                                             Prev_Func = SXAD
-                                            If (RX_stat <> TIMEOUT_RX) Then
+                                            If (RX_stat And (ERROR_RX Or TIMEOUT_RX)) = 0 Then
                                                 '---Send values---
 
                                                 Set_OP_Param("YAS", YA_imax.Text)
@@ -1451,7 +1459,7 @@ Tock_done:
 
                                                                                     Set_OP_Param("YAD", Y_auxd.Text)
                                                                                     Prev_Func = SYAD
-                                                                                    If (RX_stat <> TIMEOUT_RX) Then
+                                                                                    If (RX_stat And (ERROR_RX Or TIMEOUT_RX)) = 0 Then
                                                                                         CM_status.Text = "New operating values written"
                                                                                         CM_status.ForeColor = Color.Green
                                                                                         Op_wr_settings.Enabled = True
@@ -1557,8 +1565,8 @@ Tock_it:
     End Sub
 
     ''' <summary>
-    ''' Sends BE, stops parsing replies, gives the board 500 ms, then runs reflash.bat from the
-    ''' working directory.
+    ''' Sends BE, stops parsing replies, gives the board 500 ms, closes the port so the flashing
+    ''' tool can use it, then runs reflash.bat from the working directory.
     ''' </summary>
     Private Sub Reflash_JS_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Reflash_JS.Click
 
@@ -1570,8 +1578,8 @@ Tock_it:
 
         Try
             ELBENOR_ser_port.DiscardInBuffer()
-            ' Detaching the handler keeps bootloader output from being parsed as replies. The port
-            ' itself is left open.
+            ' Detaching the handler keeps bootloader output from being parsed as replies. Open port
+            ' binds it again.
             RemoveHandler ELBENOR_ser_port.DataReceived, AddressOf Me.ELBENOR_ser_port_DataReceived
             Reflash_JS.Enabled = False
             Disable_COM_ctrls()
@@ -1595,6 +1603,7 @@ Tock_it:
             sw.Stop()
             debug_Out.Enabled = False
             ELBENOR_ser_port.DiscardInBuffer()
+            ELBENOR_ser_port.Close()
 
 
         Catch ex As Exception
@@ -1614,12 +1623,17 @@ Tock_it:
         If System.IO.File.Exists("reflash.bat") = True Then
             CM_status.Text = "Reflash file found"
             CM_status.ForeColor = Color.Blue
-            ' Shell with Wait True blocks for up to 4000 ms. It returns after that even if the
-            ' script is still running, and the success text is shown in both cases.
-            Shell("reflash.bat", AppWinStyle.Hide, True, 4000)
-            CM_status.Text = "ELBENOR board reprogrammed"
-            CM_status.ForeColor = Color.Green
-            CM_status.BackColor = CM_status.BackColor
+            ' Blocks for up to 4000 ms. Only a script that has ended within that time with exit
+            ' code 0 counts as success.
+            Dim flash = Process.Start(New ProcessStartInfo("reflash.bat") With {.WindowStyle = ProcessWindowStyle.Hidden})
+            If flash.WaitForExit(4000) AndAlso flash.ExitCode = 0 Then
+                CM_status.Text = "ELBENOR board reprogrammed"
+                CM_status.ForeColor = Color.Green
+                CM_status.BackColor = CM_status.BackColor
+            Else
+                CM_status.Text = "ELBENOR board not reprogrammed"
+                CM_status.ForeColor = Color.Red
+            End If
         Else
             CM_status.Text = "Reflash file not found"
             CM_status.ForeColor = Color.Red
@@ -2178,7 +2192,8 @@ Tock_it:
                         Do
                             Application.DoEvents()
 
-                            If (Oper_X_axis.raw_Out > JS_CEN_H And Oper_X_axis.raw_Out < JS_CEN_L) Then
+                            ' Ends once raw X has stayed inside the center window for 500 ms.
+                            If (Oper_X_axis.raw_Out > JS_CEN_H Or Oper_X_axis.raw_Out < JS_CEN_L) Then
 
                                 tock_the_clock.Restart()
 

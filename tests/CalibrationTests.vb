@@ -48,7 +48,10 @@ Public Class CalibrationTests
             app.Board.MoveStick(6000, 4000)
             WaitForStep(app, "Joystick LEFT")
             app.Board.MoveStick(2000, 4000)
+            WaitForStep(app, "Joystick Center")
+            app.Board.MoveStick(4000, 4000)
             WaitForStep(app, "Test Joystick Range")
+            app.Board.MoveStick(2000, 4000)
             ' 2000 of travel less half of the 10% deadband is 1900, scale 1900/50 = 38; the deadband doubled is 200.
             Assert.Equal({0, 38, 38, 38, 38, 4000, 4000, 200, 200}, app.Board.Calibration)
             app.WaitFor(Function() app.Read(Function() app.Form.X_axis_scaled.Text) = "-50", "output scaled by the new values")
@@ -66,6 +69,11 @@ Public Class CalibrationTests
         End Using
     End Sub
 
+    Private Shared Sub CopyReflashBat(app As App)
+        Dim root = IO.Path.GetFullPath(IO.Path.Combine(IO.Path.GetDirectoryName(GetType(App).Assembly.Location), "../../../.."))
+        IO.File.Copy(IO.Path.Combine(root, "stubs/reflash.bat"), IO.Path.Combine(app.Folder, "reflash.bat"))
+    End Sub
+
     Private Shared Sub Reprogram(app As App, status As String)
         app.OpenPort()
         app.ShowTab(app.Form.Upgrade)
@@ -74,12 +82,23 @@ Public Class CalibrationTests
     End Sub
 
     <Fact>
-    Public Sub Reprogram_mode_runs_reflash_bat()
+    Public Sub Reprogram_mode_gives_up_the_port_runs_reflash_bat_and_lets_the_port_open_again()
         Using app As New App()
-            Dim root = IO.Path.GetFullPath(IO.Path.Combine(IO.Path.GetDirectoryName(GetType(App).Assembly.Location), "../../../.."))
-            IO.File.Copy(IO.Path.Combine(root, "stubs/reflash.bat"), IO.Path.Combine(app.Folder, "reflash.bat"))
+            CopyReflashBat(app)
             Reprogram(app, "ELBENOR board reprogrammed")
             Assert.StartsWith("reflash.bat ran", IO.File.ReadAllText(IO.Path.Combine(app.Folder, "reflash.log")))
+            Threading.Thread.Sleep(2000) ' the board's bootloader pause
+            app.OpenPort()
+            Assert.Equal("Values refreshed", app.Read(Function() app.Form.CM_status.Text))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Reprogram_mode_says_so_when_reflash_bat_fails()
+        Using app As New App()
+            CopyReflashBat(app)
+            IO.Directory.CreateDirectory(IO.Path.Combine(app.Folder, "reflash.log")) ' the script cannot write its log
+            Reprogram(app, "ELBENOR board not reprogrammed")
         End Using
     End Sub
 

@@ -91,6 +91,22 @@ Public Class SerialTests
     End Sub
 
     <Fact>
+    Public Sub Write_setup_times_out_when_the_board_misses_a_command_while_live_output_streams()
+        Using app As New App()
+            app.OpenPort()
+            app.WaitFor(Function() app.Read(Function() app.Form.X_axis_scaled.Text) <> "", "the live output")
+            app.ShowTab(app.Form.Operating)
+            ' The board misses the first command, then streams again while the form waits for its reply.
+            app.Board.Powered = False
+            app.Click(app.Form.Op_wr_settings)
+            app.WaitForStatus("Waiting for reply to SXAS")
+            Threading.Thread.Sleep(100)
+            app.Board.Powered = True
+            app.WaitForStatus("Error writing new values Set XA current max")
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Live_output_follows_the_stick()
         Using app As New App()
             app.OpenPort()
