@@ -1,4 +1,4 @@
-' Issue 4: calibration and reprogram mode against the board stand-in.
+' Calibration and reprogram mode against the board stand-in.
 Public Class CalibrationTests
 
     Private Shared Sub SensorAtDefaults(board As Stubs.Board)

@@ -1,4 +1,4 @@
-' Issue 3: talking to the board stand-in through the form's serial controls.
+' Talking to the board stand-in through the form's serial controls.
 Public Class SerialTests
 
     Private Shared Function Boxes(f As ELBENOR_config) As Dictionary(Of String, TextBox)

@@ -1,4 +1,4 @@
-' Issue 2: the start, its presets and the port list watch.
+' The start, its presets and the port list watch.
 Public Class StartTests
 
     <Fact>
