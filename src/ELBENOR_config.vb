@@ -456,7 +456,7 @@ Public Class ELBENOR_config
         CM_status.Text = "Waiting for reply " & ELBENOR_ser_port.BytesToRead
         CM_status.ForeColor = Color.Blue
         RX_timeout.Enabled = True
-        While ((RX_stat And 1) = 1)
+        While ((RX_stat And WAIT_RX) = WAIT_RX)
             Application.DoEvents()
         End While
 
@@ -495,7 +495,7 @@ Public Class ELBENOR_config
             CM_status.ForeColor = Color.Blue
             RX_timeout.Enabled = True
 
-            While ((RX_stat And 1) = 1)
+            While ((RX_stat And WAIT_RX) = WAIT_RX)
                 Application.DoEvents()
             End While
 
@@ -607,7 +607,7 @@ Public Class ELBENOR_config
         If InStr(ELBENOR_data, "Debug out:", CompareMethod.Text) Then
 
             ' Tells debug_Out_Tick that frames are still arriving, so it does not send another DS.
-            Datain_stat = 1
+            Datain_stat = DBG_RX
             ' Fixed 1-based columns of the debug frame: raw X at 15-18, raw Y at 21-24, scaled X
             ' at 27-30, scaled Y at 33-36, each four hex digits. Val with "&H" reads them as hex,
             ' e.g. "0FA0" gives 4000. A character that is not hex ends the number.
@@ -1208,7 +1208,7 @@ Public Class ELBENOR_config
 
         CM_status.Text = "Waiting for reply "
         CM_status.ForeColor = Color.Blue
-        While ((RX_stat And 1) = 1)
+        While ((RX_stat And WAIT_RX) = WAIT_RX)
             Application.DoEvents()
         End While
 
@@ -1245,7 +1245,7 @@ Public Class ELBENOR_config
 
         CM_status.Text = "Waiting for reply "
         CM_status.ForeColor = Color.Blue
-        While ((RX_stat And 1) = 1)
+        While ((RX_stat And WAIT_RX) = WAIT_RX)
             Application.DoEvents()
         End While
 
@@ -1276,7 +1276,7 @@ Public Class ELBENOR_config
 
         CM_status.Text = "Waiting for reply to " & Mid(cmd, 1, 4)
         CM_status.ForeColor = Color.Blue
-        While ((RX_stat And 1) = 1)
+        While ((RX_stat And WAIT_RX) = WAIT_RX)
             Application.DoEvents()
         End While
 
@@ -1326,7 +1326,7 @@ Public Class ELBENOR_config
             CM_status.Text = "Waiting for reply"
             CM_status.ForeColor = Color.Blue
             RX_timeout.Enabled = True
-            While ((RX_stat And 1) = 1)
+            While ((RX_stat And WAIT_RX) = WAIT_RX)
                 Application.DoEvents()
             End While
         End If
@@ -1534,7 +1534,7 @@ Tock_done:
 
         CM_status.Text = "Waiting for reply "
         CM_status.ForeColor = Color.Blue
-        While ((RX_stat And 1) = 1)
+        While ((RX_stat And WAIT_RX) = WAIT_RX)
             Application.DoEvents()
         End While
         If RX_stat <> TIMEOUT_RX Then
@@ -1983,7 +1983,7 @@ Tock_it:
         init_needed = 0
         Reset_range()
 
-        ELBENOR_cmd = "H1:1022" & vbCr
+        ELBENOR_cmd = "H1:" & KALPHA & vbCr
         RX_stat = RX_stat Or WAIT_RX
         ELBENOR_ser_port.Write(ELBENOR_cmd)
         If RX_stat <> TIMEOUT_RX Then
@@ -1998,7 +1998,7 @@ Tock_it:
                 init_needed = 1
 
             End If
-            ELBENOR_cmd = "H1:1024" & vbCr
+            ELBENOR_cmd = "H1:" & KBETA & vbCr
             RX_stat = RX_stat Or WAIT_RX
             ELBENOR_ser_port.Write(ELBENOR_cmd)
 
@@ -2010,7 +2010,7 @@ Tock_it:
 
                 End If
 
-                ELBENOR_cmd = "H1:1030" & vbCr
+                ELBENOR_cmd = "H1:" & KT & vbCr
                 RX_stat = RX_stat Or WAIT_RX
                 ELBENOR_ser_port.Write(ELBENOR_cmd)
 
@@ -2036,7 +2036,7 @@ Tock_it:
                     tock_the_clock.Reset()
                     tock_the_clock.Start()
                     ' Waits at most 500 ms for a pending reply.
-                    While ((RX_stat And 1) = 1) And tock_the_clock.ElapsedMilliseconds < 500
+                    While ((RX_stat And WAIT_RX) = WAIT_RX) And tock_the_clock.ElapsedMilliseconds < 500
                         Application.DoEvents()
                     End While
                     tock_the_clock.Stop()
