@@ -188,8 +188,7 @@ Public Class ELBENOR_config
     Const SYAD As String = "Set Y Auxilary delay"
 
     ''' <summary>
-    ''' Divisor that turns axis travel into a scale (travel/50). It also serves as a 50 ms pause
-    ''' when opening the port.
+    ''' Divisor that turns axis travel into a scale (travel/50).
     ''' </summary>
     Const OUT_RES As Integer = 50
 
@@ -341,9 +340,9 @@ Public Class ELBENOR_config
             Try
                 ELBENOR_ser_port.PortName = CStr(Serial_ports.SelectedItem)
                 ELBENOR_ser_port.Open()
-                ' Uses OUT_RES as a 50 ms pause. Bytes received during it are discarded, so the
-                ' first command starts from an empty buffer.
-                System.Threading.Thread.Sleep(OUT_RES)
+                ' A 50 ms pause. Bytes received during it are discarded, so the first command
+                ' starts from an empty buffer.
+                System.Threading.Thread.Sleep(50)
                 ELBENOR_ser_port.DiscardInBuffer()
                 ELBENOR_ser_port.DiscardOutBuffer()
                 ' The Handles clause already binds the handler and Reflash_JS_Click unbinds it;
@@ -1152,8 +1151,7 @@ Public Class ELBENOR_config
     ''' <summary>
     ''' Writes the calibration results to "IS:" addresses 0001 to 0008 in this order: X A/B scales,
     ''' Y A/B scales, X and Y centers, X and Y deadbands. Each write waits for its reply, and a
-    ''' timeout stops the rest. HAL_OP_PL supplies the eighth address, so this relies on that
-    ''' constant staying "0008".
+    ''' timeout stops the rest.
     ''' </summary>
     Private Sub Set_JS_Params()
 
@@ -1171,7 +1169,7 @@ Public Class ELBENOR_config
                             If (RX_stat <> TIMEOUT_RX) Then
                                 Set_IS_Param("0007", Oper_X_axis.calc_Dband.ToString)
                                 If (RX_stat <> TIMEOUT_RX) Then
-                                    Set_IS_Param(HAL_OP_PL, Oper_Y_axis.calc_Dband.ToString)
+                                    Set_IS_Param("0008", Oper_Y_axis.calc_Dband.ToString)
                                     If (RX_stat <> TIMEOUT_RX) Then
                                         ELBENOR_cmd = "DS" & vbCr
                                         ELBENOR_ser_port.Write(ELBENOR_cmd)
