@@ -226,7 +226,6 @@ Public Class ELBENOR_config
                 sr.BaseStream.Position = 0
                 fileReader = sr.ReadToEnd
 
-                ReDim Control_search(Control_length)
                 Control_cntr = 0
                 Control_mnfs = 0
                 Control_inst = 0
@@ -275,7 +274,6 @@ Public Class ELBENOR_config
                         Control_Configs(Control_mnfs).Control_Cfg(Control_cntr).Dead_Band = Control_search(24)
                         Control_cntr = Control_cntr + 1
                         Control_inst = Control_inst + 1
-                        Control_search(0) = ""
                         Control_search = Control_Setup(Control_inst).Split(",")
                     Loop
 
@@ -306,7 +304,6 @@ Public Class ELBENOR_config
                     Control_cntr = Control_cntr + 1
                 End While
                 Control_List.SelectedIndex = 0
-                Control_mnfs = 0
             End Using
 
         Catch ex As Exception
@@ -562,12 +559,6 @@ Public Class ELBENOR_config
         Dim Cord_count As Integer
         Dim Srch_port As String
         Dim Op_value As String
-        Dim XB_max_ch As String
-        Dim XB_min_ch As String
-        Dim Y_string_B_ch As String
-        Dim Y_string_A_ch As String
-        Dim X_center As Integer
-        Dim Y_Center As Integer
 
 
         Try
@@ -620,10 +611,6 @@ Public Class ELBENOR_config
 
             X_val_ch = Mid(ELBENOR_data, 27, 4)
             Y_val_ch = Mid(ELBENOR_data, 33, 4)
-            XB_max_ch = Mid(ELBENOR_data, 45, 4)
-            XB_min_ch = Mid(ELBENOR_data, 51, 4)
-            Y_string_A_ch = Mid(ELBENOR_data, 57, 4)
-            Y_string_B_ch = Mid(ELBENOR_data, 63, 4)
 
             SetXaxisScaled(Val("&H" & X_val_ch).ToString)
             SetYaxisScaled(Val("&H" & Y_val_ch).ToString)
@@ -657,7 +644,6 @@ Public Class ELBENOR_config
                 If (Cord_start > Oper_X_axis.calc_Dband) Then
                     Oper_X_axis.calc_Dband = Cord_start
                 End If
-                X_center = Oper_X_axis.A_Scale
             Else
                 ' Mirror of the branch above for travel below center, feeding B_range and B_Scale.
                 ' X_val equal to Center also lands here, with zero travel.
@@ -679,7 +665,6 @@ Public Class ELBENOR_config
                 If (Cord_start > Oper_X_axis.calc_Dband) Then
                     Oper_X_axis.calc_Dband = Cord_start
                 End If
-                X_center = Oper_X_axis.B_Scale
             End If
 
             If (Y_val > Oper_Y_axis.Center) Then
@@ -701,7 +686,6 @@ Public Class ELBENOR_config
                 If (Cord_start > Oper_Y_axis.calc_Dband) Then
                     Oper_Y_axis.calc_Dband = Cord_start
                 End If
-                Y_Center = Oper_Y_axis.A_Scale
             Else
                 Cord_start = ((Oper_Y_axis.Center - Y_val) * (Val(DB_Pctn.Text) / 2 / 100))
                 If Y_val < Oper_Y_axis.Center - Cord_start Then
@@ -723,7 +707,6 @@ Public Class ELBENOR_config
                 If (Cord_start > Oper_Y_axis.calc_Dband) Then
                     Oper_Y_axis.calc_Dband = Cord_start
                 End If
-                Y_Center = Oper_Y_axis.B_Scale
             End If
             ' With only X gated, Y gets a fixed deadband of 8000 and copies X's scales. With both
             ' axes gated, neither override applies.
@@ -765,7 +748,6 @@ Public Class ELBENOR_config
             SetXBrampOp(Op_value)
             Op_value = Val(Mid(ELBENOR_data, 77, 4)).ToString()
             SetXBimaxOp(Op_value)
-            Op_value = Val(Mid(ELBENOR_data, 87, 2)).ToString()
             Op_value = Val(Mid(ELBENOR_data, 95, 2)).ToString()
             SetXauxdOp(Op_value)
             Op_value = Val(Mid(ELBENOR_data, 103, 3)).ToString()
@@ -791,7 +773,6 @@ Public Class ELBENOR_config
             SetYBrampOp(Op_value)
             Op_value = Val(Mid(ELBENOR_data, 77, 4)).ToString()
             SetYBimaxOp(Op_value)
-            Op_value = Val(Mid(ELBENOR_data, 87, 2)).ToString()
             Op_value = Val(Mid(ELBENOR_data, 95, 2)).ToString()
             SetYauxdOp(Op_value)
             Op_value = Val(Mid(ELBENOR_data, 103, 3)).ToString()
@@ -1323,7 +1304,6 @@ Public Class ELBENOR_config
             RX_timeout.Enabled = True
             CM_status.Text = "Waiting for reply"
             CM_status.ForeColor = Color.Blue
-            RX_timeout.Enabled = True
             While ((RX_stat And WAIT_RX) = WAIT_RX)
                 Application.DoEvents()
             End While
@@ -1627,7 +1607,6 @@ Tock_it:
             If flash.WaitForExit(4000) AndAlso flash.ExitCode = 0 Then
                 CM_status.Text = "ELBENOR board reprogrammed"
                 CM_status.ForeColor = Color.Green
-                CM_status.BackColor = CM_status.BackColor
             Else
                 CM_status.Text = "ELBENOR board not reprogrammed"
                 CM_status.ForeColor = Color.Red
