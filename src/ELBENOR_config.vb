@@ -145,7 +145,7 @@ Public Class ELBENOR_config
     Const FREE_LL As String = "1018"
     Const FREE_LH As String = "1026"
     Const FREE_HL As String = "1028"
-    Const FRERE_HH As String = "103E"
+    Const FREE_HH As String = "103E"
 
     ''' <summary>
     ''' Default register values for Init_HALL_sensor. The Double values go through Int and Hex; the
@@ -2222,13 +2222,13 @@ Toggle:
     ''' </summary>
     Private Sub Company_Name_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Company_Name.SelectedIndexChanged
 
-        Dim Company_Found As Integer
-        Company_Found = 0
+        Dim Control_cntr As Integer
+        Control_cntr = 0
         Control_List.Items.Clear()
 
-        While Control_Configs(Company_Name.SelectedIndex).Control_Cfg.Length > Company_Found
-            Control_List.Items.Add(Control_Configs(Company_Name.SelectedIndex).Control_Cfg(Company_Found).Control_Number)
-            Company_Found = Company_Found + 1
+        While Control_Configs(Company_Name.SelectedIndex).Control_Cfg.Length > Control_cntr
+            Control_List.Items.Add(Control_Configs(Company_Name.SelectedIndex).Control_Cfg(Control_cntr).Control_Number)
+            Control_cntr = Control_cntr + 1
         End While
         Control_List.SelectedIndex = 0
 
